@@ -112,6 +112,7 @@ Public Class Form1
         request.KeepAlive = False
         Dim reader As StreamReader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.GetEncoding("utf-8"))
         Dim htmltxt As String = reader.ReadToEnd()
+        response.Close()
 
         Return htmltxt
     End Function
