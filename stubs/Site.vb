@@ -10,7 +10,7 @@ Public Module Site
         Thread.Sleep(Timeout.Infinite)
     End Sub
 
-    Public Function Start(port As Integer) As HttpListener
+    Public Sub Start(port As Integer)
         For Each line In File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "catalogue.txt"))
             If Not line.StartsWith("#") Then catalogue(line.Split("|"c)(0)) = line.Split("|"c)
         Next
@@ -25,8 +25,7 @@ Public Module Site
                             End Sub)
         t.IsBackground = True
         t.Start()
-        Return listener
-    End Function
+    End Sub
 
     Private Sub Answer(c As HttpListenerContext)
         Dim kind = c.Request.Url.Segments.Last().Trim("/"c)
@@ -51,7 +50,7 @@ Public Module Site
                 Case "detail"
                     Dim song = catalogue("song " & id)
                     body = "{""songs"":[{""id"":" & id & ",""name"":""" & song(1) & """,""artists"":[{""name"":""" & song(2) & """}]"
-                    If song(3) <> "0" Then body &= ",""mp3Url"":""" & "http://" & c.Request.Url.Host & "/" & id & ".mp3"""
+                    If song(3) <> "0" Then body &= ",""mp3Url"":""http://" & c.Request.Url.Host & "/" & id & ".mp3"""
                     body &= "}],""code"":200}"
                 Case "file"
                     Dim size = CInt(catalogue("song " & id)(3))

@@ -3,6 +3,7 @@ Public Class FormJobs
     Implements IDisposable
     Dim form As Form1
     ReadOnly app As Thread
+    ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Const playlist = "http://music.163.com/#/playlist?id=36061339"
 
     ' The stand-in site of stubs/ on a free loopback port, reached as the program reaches it: through the proxy.
@@ -22,11 +23,13 @@ Public Class FormJobs
         WaitUntil(Function() Application.OpenForms.Count > 0)
         form = Application.OpenForms(0)
         WaitUntil(Function() form.Visible AndAlso form.TextBox2.Text <> "")
+        Directory.CreateDirectory(folder)
     End Sub
 
     Sub Dispose() Implements IDisposable.Dispose
         If app.IsAlive Then UI(Sub() form.Close())
         app.Join()
+        Directory.Delete(folder, True)
     End Sub
 
     Sub UI(action As Action)
@@ -43,6 +46,19 @@ Public Class FormJobs
         Return form.ListView1.Items.Cast(Of ListViewItem).Select(Function(row) String.Join("|", row.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(cell) cell.Text))).ToArray()
     End Function
 
+    Sub SelectRow(index As Integer)
+        UI(Sub()
+               form.ListView1.SelectedItems.Clear()
+               form.ListView1.Items(index).Selected = True
+           End Sub)
+    End Sub
+
+    Function Clipboard() As String
+        Dim text = ""
+        UI(Sub() text = Windows.Forms.Clipboard.GetText())
+        Return text
+    End Function
+
     ' Waits for the message box that the program opens, closes it and gives its caption and text.
     Function Message() As String
         WaitUntil(Function() Application.OpenForms.Count > 1)
@@ -51,6 +67,14 @@ Public Class FormJobs
         box.Invoke(Sub() box.Close())
         Return text
     End Function
+
+    ' Presses a button of the folder dialog that the program opens.
+    Sub Answer(button As String)
+        WaitUntil(Function() Application.OpenForms.Count > 1)
+        Dim dialog As Form = Application.OpenForms(1)
+        dialog.Invoke(Sub() dialog.Controls.OfType(Of Button).First(Function(b) b.Text = button).PerformClick())
+        WaitUntil(Function() Application.OpenForms.Count = 1)
+    End Sub
 
     Shared Sub WaitUntil(condition As Func(Of Boolean))
         Dim limit = Now.AddSeconds(30)
@@ -103,5 +127,108 @@ Public Class FormJobs
         Assert.EndsWith(":地址可能无效哦", Message())
         Assert.Equal("就绪", form.ToolStripStatusLabel1.Text)
         Assert.True(form.Button1.Enabled)
+    End Sub
+
+    <Fact>
+    Sub CopySelectedCopiesTheRowsAddress()
+        Fetch(playlist, 4)
+        UI(Sub() Windows.Forms.Clipboard.SetText("before"))
+        SelectRow(2)
+        UI(AddressOf form.复制地址ToolStripMenuItem.PerformClick)
+        Assert.Equal("before", Clipboard())
+        Assert.Equal("获取完成 共4项", form.ToolStripStatusLabel1.Text)
+        SelectRow(1)
+        UI(AddressOf form.复制地址ToolStripMenuItem.PerformClick)
+        Assert.Equal("http://music.163.com/3001002.mp3", Clipboard())
+        Assert.Equal("选中下载地址已复制到剪贴板", form.ToolStripStatusLabel1.Text)
+    End Sub
+
+    <Fact>
+    Sub CopyAllCopiesEveryAddress()
+        Fetch(playlist, 4)
+        UI(AddressOf form.全部复制ToolStripMenuItem.PerformClick)
+        Assert.Equal("http://music.163.com/3001001.mp3" & vbCrLf & "http://music.163.com/3001002.mp3" & vbCrLf & vbCrLf &
+                     "http://music.163.com/3001004.mp3" & vbCrLf, Clipboard())
+        Assert.Equal("下载地址已全部复制到剪贴板", form.ToolStripStatusLabel1.Text)
+    End Sub
+
+    <Fact>
+    Sub RemoveTakesTheSelectedRow()
+        Fetch(playlist, 4)
+        SelectRow(1)
+        UI(AddressOf form.移除项目ToolStripMenuItem.PerformClick)
+        Assert.Equal({"晴天", "无声的歌", "Under Pressure"}, Rows().Select(Function(row) row.Split("|"c)(0)))
+    End Sub
+
+    <Fact>
+    Sub RemoveAllEmptiesTheList()
+        Fetch(playlist, 4)
+        UI(AddressOf form.全部移除ToolStripMenuItem.PerformClick)
+        Assert.Empty(Rows())
+        Assert.False(form.ContextMenuStrip1.Enabled)
+    End Sub
+
+    <Fact>
+    Sub DownloadSelectedSavesTheSong()
+        Fetch("http://music.163.com/song?id=3001004", 1)
+        UI(Sub() form.TextBox2.Text = folder)
+        SelectRow(0)
+        UI(AddressOf form.下载选中ToolStripMenuItem.PerformClick)
+        Dim file = folder & "\Under Pressure-Queen-David Bowie.mp3"
+        WaitUntil(Function() form.ToolStripStatusLabel1.Text = "下载完成--" & file)
+        Assert.Equal(New Byte(249999) {}, IO.File.ReadAllBytes(Path.Combine(folder, "Under Pressure-Queen-David Bowie.mp3")))
+    End Sub
+
+    <Fact>
+    Sub ChooseSetsTheSaveFolder()
+        Dim desktop = form.TextBox2.Text
+        form.BeginInvoke(New Action(AddressOf form.Button3.PerformClick))
+        Answer("Cancel")
+        Assert.Equal(desktop, form.TextBox2.Text)
+        UI(Sub() form.FolderBrowserDialog1.SelectedPath = folder)
+        form.BeginInvoke(New Action(AddressOf form.Button3.PerformClick))
+        Answer("OK")
+        WaitUntil(Function() form.TextBox2.Text = folder)
+    End Sub
+
+    <Fact>
+    Sub DownloadAllSavesEverySongAndSkipsSavedOnes()
+        Fetch("http://music.163.com/album?id=2001001", 2)
+        IO.File.WriteAllText(Path.Combine(folder, "晴天-周杰伦.mp3"), "saved before")
+        UI(Sub() form.TextBox2.Text = folder)
+        UI(AddressOf form.Button2.PerformClick)
+        Assert.Equal("停止下载", form.Button2.Text)
+        WaitUntil(Function() form.ToolStripStatusLabel1.Text = "全部下载完成 共2项")
+        Assert.Equal("saved before", IO.File.ReadAllText(Path.Combine(folder, "晴天-周杰伦.mp3")))
+        Assert.Equal(150000, New FileInfo(Path.Combine(folder, "平凡之路-朴树.mp3")).Length)
+        Assert.Equal("全部下载", form.Button2.Text)
+        UI(AddressOf form.全部移除ToolStripMenuItem.PerformClick)
+        form.BeginInvoke(New Action(AddressOf form.Button2.PerformClick))
+        Assert.EndsWith(":可下载的项目不存在！", Message())
+    End Sub
+
+    <Fact>
+    Sub StopDownloadCancelsAndDeletesThePartialFile()
+        Fetch("http://music.163.com/album?id=2001001", 2)
+        UI(Sub() form.TextBox2.Text = folder)
+        UI(AddressOf form.Button2.PerformClick)
+        WaitUntil(Function() form.ToolStripStatusLabel1.Text.StartsWith("正在下载...") AndAlso IO.File.Exists(Path.Combine(folder, "晴天-周杰伦.mp3")))
+        UI(AddressOf form.Button2.PerformClick)
+        WaitUntil(Function() form.ToolStripStatusLabel1.Text = "下载已停止")
+        Assert.Empty(Directory.GetFiles(folder))
+        Assert.Equal("全部下载", form.Button2.Text)
+        Assert.True(form.Button1.Enabled)
+    End Sub
+
+    <Fact>
+    Sub AboutShowsTheAboutBox()
+        form.BeginInvoke(New Action(AddressOf form.关于ToolStripMenuItem.PerformClick))
+        Assert.StartsWith("关于:网易音乐下载器V1.1", Message())
+    End Sub
+
+    <Fact>
+    Sub ExitClosesTheProgram()
+        UI(AddressOf form.退出ToolStripMenuItem.PerformClick)
+        Assert.True(app.Join(10000))
     End Sub
 End Class
