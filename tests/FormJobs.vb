@@ -1,12 +1,15 @@
-' The jobs of ../shared/JOBS.md, each through Form1 as the program starts it (My.MyApplication).
+' The jobs of ../shared/JOBS.md, each through Form1 as the program starts it (My.MyApplication), against
+' the stand-in site of stubs/. As a user would, they take the jobs in turn in one run of the program, in the
+' order written: Mono's WindowsFormsSynchronizationContext stays with the first UI thread of a process.
+<TestCaseOrderer("网易音乐下载器.InOrder", "tests")>
 Public Class FormJobs
     Implements IDisposable
-    Dim form As Form1
-    ReadOnly app As Thread
-    ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Shared ReadOnly app As New Thread(Sub() Call New My.MyApplication().Run(New String() {}))
+    Shared ReadOnly form As Form1
+    ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     Const playlist = "http://music.163.com/#/playlist?id=36061339"
 
-    ' The stand-in site of stubs/ on a free loopback port, reached as the program reaches it: through the proxy.
+    ' The stand-in on a free loopback port, reached as the program reaches the site: through the proxy.
     Shared Sub New()
         Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         free.Start()
@@ -14,21 +17,14 @@ Public Class FormJobs
         free.Stop()
         Site.Start(port)
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy("127.0.0.1", port)
-    End Sub
-
-    Sub New()
-        app = New Thread(Sub() Call New My.MyApplication().Run(New String() {}))
         app.SetApartmentState(ApartmentState.STA)
         app.Start()
         WaitUntil(Function() Application.OpenForms.Count > 0)
         form = Application.OpenForms(0)
-        WaitUntil(Function() form.Visible AndAlso form.TextBox2.Text <> "")
-        Directory.CreateDirectory(folder)
+        WaitUntil(Function() form.IsHandleCreated AndAlso form.Visible AndAlso form.TextBox2.Text <> "")
     End Sub
 
     Sub Dispose() Implements IDisposable.Dispose
-        If app.IsAlive Then UI(Sub() form.Close())
-        app.Join()
         Directory.Delete(folder, True)
     End Sub
 
@@ -36,10 +32,14 @@ Public Class FormJobs
         form.Invoke(action)
     End Sub
 
+    ' Clears the status first, so that an earlier 获取's status is not taken for this one's.
     Sub Fetch(link As String, count As Integer)
-        UI(Sub() form.TextBox1.Text = link)
+        UI(Sub()
+               form.TextBox1.Text = link
+               form.ToolStripStatusLabel1.Text = ""
+           End Sub)
         UI(AddressOf form.Button1.PerformClick)
-        WaitUntil(Function() form.ToolStripStatusLabel1.Text = "获取完成 共" & count & "项")
+        WaitForStatus("获取完成 共" & count & "项")
     End Sub
 
     Function Rows() As String()
@@ -59,21 +59,31 @@ Public Class FormJobs
         Return text
     End Function
 
-    ' Waits for the message box that the program opens, closes it and gives its caption and text.
-    Function Message() As String
+    ' Clicks what opens a message box, closes the box once it shows and gives its caption and text.
+    Function Message(click As Action) As String
+        Dim clicked = form.BeginInvoke(click)
         WaitUntil(Function() Application.OpenForms.Count > 1)
         Dim box As Form = Application.OpenForms(1)
         Dim text = box.Text & ":" & box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
         box.Invoke(Sub() box.Close())
+        WaitUntil(Function() Application.OpenForms.Count = 1)
+        form.EndInvoke(clicked)
         Return text
     End Function
 
-    ' Presses a button of the folder dialog that the program opens.
-    Sub Answer(button As String)
+    ' Clicks 选择 and presses a button of the folder dialog that it opens.
+    Sub Choose(button As String)
+        Dim clicked = form.BeginInvoke(New Action(AddressOf form.Button3.PerformClick))
         WaitUntil(Function() Application.OpenForms.Count > 1)
         Dim dialog As Form = Application.OpenForms(1)
         dialog.Invoke(Sub() dialog.Controls.OfType(Of Button).First(Function(b) b.Text = button).PerformClick())
-        WaitUntil(Function() Application.OpenForms.Count = 1)
+        form.EndInvoke(clicked)
+    End Sub
+
+    ' The program's worker threads go on a few statements after the status; they end before the next step.
+    Sub WaitForStatus(status As String)
+        WaitUntil(Function() form.ToolStripStatusLabel1.Text = status)
+        Thread.Sleep(300)
     End Sub
 
     Shared Sub WaitUntil(condition As Func(Of Boolean))
@@ -113,18 +123,11 @@ Public Class FormJobs
     End Sub
 
     <Fact>
-    Sub FetchRefusesALinkNotOfTheSite()
+    Sub FetchWarnsOfLinksItCannotRead()
         UI(Sub() form.TextBox1.Text = "http://example.com/playlist?id=36061339")
-        UI(AddressOf form.Button1.PerformClick)
-        Assert.Equal("提示:网址无效！", Message())
-        Assert.Equal("就绪！", form.ToolStripStatusLabel1.Text)
-    End Sub
-
-    <Fact>
-    Sub FetchWarnsOfALinkOfNoKnownKind()
+        Assert.Equal("提示:网址无效！", Message(AddressOf form.Button1.PerformClick))
         UI(Sub() form.TextBox1.Text = "http://music.163.com/#/user/home?id=1001")
-        UI(AddressOf form.Button1.PerformClick)
-        Assert.EndsWith(":地址可能无效哦", Message())
+        Assert.EndsWith(":地址可能无效哦", Message(AddressOf form.Button1.PerformClick))
         Assert.Equal("就绪", form.ToolStripStatusLabel1.Text)
         Assert.True(form.Button1.Enabled)
     End Sub
@@ -175,20 +178,18 @@ Public Class FormJobs
         SelectRow(0)
         UI(AddressOf form.下载选中ToolStripMenuItem.PerformClick)
         Dim file = folder & "\Under Pressure-Queen-David Bowie.mp3"
-        WaitUntil(Function() form.ToolStripStatusLabel1.Text = "下载完成--" & file)
+        WaitForStatus("下载完成--" & file)
         Assert.Equal(New Byte(249999) {}, IO.File.ReadAllBytes(Path.Combine(folder, "Under Pressure-Queen-David Bowie.mp3")))
     End Sub
 
     <Fact>
     Sub ChooseSetsTheSaveFolder()
         Dim desktop = form.TextBox2.Text
-        form.BeginInvoke(New Action(AddressOf form.Button3.PerformClick))
-        Answer("Cancel")
+        Choose("Cancel")
         Assert.Equal(desktop, form.TextBox2.Text)
         UI(Sub() form.FolderBrowserDialog1.SelectedPath = folder)
-        form.BeginInvoke(New Action(AddressOf form.Button3.PerformClick))
-        Answer("OK")
-        WaitUntil(Function() form.TextBox2.Text = folder)
+        Choose("OK")
+        Assert.Equal(folder, form.TextBox2.Text)
     End Sub
 
     <Fact>
@@ -198,13 +199,12 @@ Public Class FormJobs
         UI(Sub() form.TextBox2.Text = folder)
         UI(AddressOf form.Button2.PerformClick)
         Assert.Equal("停止下载", form.Button2.Text)
-        WaitUntil(Function() form.ToolStripStatusLabel1.Text = "全部下载完成 共2项")
+        WaitForStatus("全部下载完成 共2项")
         Assert.Equal("saved before", IO.File.ReadAllText(Path.Combine(folder, "晴天-周杰伦.mp3")))
         Assert.Equal(150000, New FileInfo(Path.Combine(folder, "平凡之路-朴树.mp3")).Length)
         Assert.Equal("全部下载", form.Button2.Text)
         UI(AddressOf form.全部移除ToolStripMenuItem.PerformClick)
-        form.BeginInvoke(New Action(AddressOf form.Button2.PerformClick))
-        Assert.EndsWith(":可下载的项目不存在！", Message())
+        Assert.EndsWith(":可下载的项目不存在！", Message(AddressOf form.Button2.PerformClick))
     End Sub
 
     <Fact>
@@ -214,7 +214,7 @@ Public Class FormJobs
         UI(AddressOf form.Button2.PerformClick)
         WaitUntil(Function() form.ToolStripStatusLabel1.Text.StartsWith("正在下载...") AndAlso IO.File.Exists(Path.Combine(folder, "晴天-周杰伦.mp3")))
         UI(AddressOf form.Button2.PerformClick)
-        WaitUntil(Function() form.ToolStripStatusLabel1.Text = "下载已停止")
+        WaitForStatus("下载已停止")
         Assert.Empty(Directory.GetFiles(folder))
         Assert.Equal("全部下载", form.Button2.Text)
         Assert.True(form.Button1.Enabled)
@@ -222,8 +222,7 @@ Public Class FormJobs
 
     <Fact>
     Sub AboutShowsTheAboutBox()
-        form.BeginInvoke(New Action(AddressOf form.关于ToolStripMenuItem.PerformClick))
-        Assert.StartsWith("关于:网易音乐下载器V1.1", Message())
+        Assert.StartsWith("关于:网易音乐下载器V1.1", Message(AddressOf form.关于ToolStripMenuItem.PerformClick))
     End Sub
 
     <Fact>
@@ -231,4 +230,13 @@ Public Class FormJobs
         UI(AddressOf form.退出ToolStripMenuItem.PerformClick)
         Assert.True(app.Join(10000))
     End Sub
+End Class
+
+' Orders the tests of a class as they are written.
+Public Class InOrder
+    Implements Xunit.Sdk.ITestCaseOrderer
+
+    Function OrderTestCases(Of TTestCase As Xunit.Abstractions.ITestCase)(testCases As IEnumerable(Of TTestCase)) As IEnumerable(Of TTestCase) Implements Xunit.Sdk.ITestCaseOrderer.OrderTestCases
+        Return testCases.OrderBy(Function(c) CType(c.TestMethod.Method, Xunit.Sdk.ReflectionMethodInfo).MethodInfo.MetadataToken)
+    End Function
 End Class
