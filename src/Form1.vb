@@ -57,8 +57,8 @@ Public Class Form1
 
                 Case 1
                     cont = url
-                    ' No page is fetched here; the id is everything after "id=" in the URL.
-                    pat = "song.id=(.+)"
+                    ' No page is fetched here; the id is the digits after "id=" in the URL.
+                    pat = "song.id=(\d+)"
 
                 Case 2
                     cont = GetHTMLInfo(url)
@@ -170,7 +170,7 @@ Public Class Form1
     Private Sub 复制地址ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 复制地址ToolStripMenuItem.Click
         Dim a As String
         Dim i As Integer
-        i = ListView1.Items.Count
+        i = ListView1.SelectedItems.Count
         a = ""
         If i > 0 Then
             a = ListView1.SelectedItems(0).SubItems(2).Text
@@ -204,7 +204,9 @@ Public Class Form1
     End Sub
 
     Private Sub 移除项目ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 移除项目ToolStripMenuItem.Click
-        ListView1.SelectedItems(0).Remove()
+        If ListView1.SelectedItems.Count > 0 Then
+            ListView1.SelectedItems(0).Remove()
+        End If
     End Sub
 
     Private Sub 全部移除ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 全部移除ToolStripMenuItem.Click
@@ -214,6 +216,9 @@ Public Class Form1
 
     Private Sub 下载选中ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 下载选中ToolStripMenuItem.Click
         Dim t As Thread
+        If ListView1.SelectedItems.Count = 0 OrElse ListView1.SelectedItems(0).SubItems(2).Text = "" Then
+            Exit Sub
+        End If
         下载完成 = False
 
         furl = ListView1.SelectedItems(0).SubItems(2).Text
@@ -273,8 +278,8 @@ Public Class Form1
         Dim i, n As Integer
         i = ListView1.Items.Count
         For n = 0 To i - 1
-            ' The stop flag is checked only between items. fname still names the file of the last
-            ' item started, so that partial file is deleted.
+            ' The stop flag is checked between items and after the last one. fname still names the
+            ' file of the last item started, so that partial file is deleted.
             If 停止下载 = True Then
 
 
@@ -289,8 +294,8 @@ Public Class Form1
             furl = ListView1.Items(n).SubItems(2).Text
             fname = TextBox2.Text & "\" & 文件名(ListView1.Items(n).Text & "-" & ListView1.Items(n).SubItems(1).Text & ".mp3")
             ' An existing file is skipped rather than overwritten, so a rerun continues where it
-            ' stopped.
-            If File.Exists(fname) = True Then
+            ' stopped. A song with no address is skipped too.
+            If furl = "" Or File.Exists(fname) = True Then
             Else
 
                 DownloadFile()
@@ -298,6 +303,11 @@ Public Class Form1
             End If
 
         Next
+        If 停止下载 = True Then
+            File.Delete(fname)
+            ToolStripStatusLabel1.Text = "下载已停止"
+            Exit Sub
+        End If
         ToolStripStatusLabel1.Text = "全部下载完成" & " 共" & i & "项"
         下载完成 = False
         Button1.Enabled = True

@@ -144,6 +144,9 @@ Public Class FormJobs
         UI(AddressOf form.复制地址ToolStripMenuItem.PerformClick)
         Assert.Equal("http://music.163.com/3001002.mp3", Clipboard())
         Assert.Equal("选中下载地址已复制到剪贴板", form.ToolStripStatusLabel1.Text)
+        UI(AddressOf form.ListView1.SelectedItems.Clear)
+        UI(AddressOf form.复制地址ToolStripMenuItem.PerformClick)
+        Assert.Equal("http://music.163.com/3001002.mp3", Clipboard())
     End Sub
 
     <Fact>
@@ -161,6 +164,9 @@ Public Class FormJobs
         SelectRow(1)
         UI(AddressOf form.移除项目ToolStripMenuItem.PerformClick)
         Assert.Equal({"晴天", "无声的歌", "Under Pressure"}, Rows().Select(Function(row) row.Split("|"c)(0)))
+        UI(AddressOf form.ListView1.SelectedItems.Clear)
+        UI(AddressOf form.移除项目ToolStripMenuItem.PerformClick)
+        Assert.Equal(3, Rows().Length)
     End Sub
 
     <Fact>
@@ -180,6 +186,12 @@ Public Class FormJobs
         Dim file = folder & "\Under Pressure-Queen-David Bowie.mp3"
         WaitForStatus("下载完成--" & file)
         Assert.Equal(New Byte(249999) {}, IO.File.ReadAllBytes(Path.Combine(folder, "Under Pressure-Queen-David Bowie.mp3")))
+        ' Nothing selected, then a song with no address: nothing to download
+        Fetch("http://music.163.com/song?id=3001003", 1)
+        UI(AddressOf form.下载选中ToolStripMenuItem.PerformClick)
+        SelectRow(0)
+        UI(AddressOf form.下载选中ToolStripMenuItem.PerformClick)
+        Assert.Equal("获取完成 共1项", form.ToolStripStatusLabel1.Text)
     End Sub
 
     <Fact>
@@ -203,6 +215,10 @@ Public Class FormJobs
         Assert.Equal("saved before", IO.File.ReadAllText(Path.Combine(folder, "晴天-周杰伦.mp3")))
         Assert.Equal(150000, New FileInfo(Path.Combine(folder, "平凡之路-朴树.mp3")).Length)
         Assert.Equal("全部下载", form.Button2.Text)
+        Fetch("http://music.163.com/song?id=3001003", 1)
+        UI(AddressOf form.Button2.PerformClick)
+        WaitForStatus("全部下载完成 共1项")
+        Assert.Equal(2, Directory.GetFiles(folder).Length)
         UI(AddressOf form.全部移除ToolStripMenuItem.PerformClick)
         Assert.EndsWith(":可下载的项目不存在！", Message(AddressOf form.Button2.PerformClick))
     End Sub
@@ -218,6 +234,13 @@ Public Class FormJobs
         Assert.Empty(Directory.GetFiles(folder))
         Assert.Equal("全部下载", form.Button2.Text)
         Assert.True(form.Button1.Enabled)
+        ' Stopped at the last song, 平凡之路, as 晴天 is there already
+        IO.File.WriteAllText(Path.Combine(folder, "晴天-周杰伦.mp3"), "saved before")
+        UI(AddressOf form.Button2.PerformClick)
+        WaitUntil(Function() form.ToolStripStatusLabel1.Text.StartsWith("正在下载...") AndAlso IO.File.Exists(Path.Combine(folder, "平凡之路-朴树.mp3")))
+        UI(AddressOf form.Button2.PerformClick)
+        WaitForStatus("下载已停止")
+        Assert.Equal({Path.Combine(folder, "晴天-周杰伦.mp3")}, Directory.GetFiles(folder))
     End Sub
 
     <Fact>
