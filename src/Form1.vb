@@ -143,25 +143,25 @@ Public Class Form1
 
         For Each ma As Match In matches
 
-            Dim title, sing As String
+            Dim title, singer As String
             title = ma.Groups(1).Value
             title = title.Replace("/", "-")
-            sing = ma.Groups(2).Value
-            sing = sing.Replace("/", "-")
+            singer = ma.Groups(2).Value
+            singer = singer.Replace("/", "-")
 
-            Dim sd As ListViewItem = ListView1.Items.Add(title)
-            sd.SubItems.Add(sing)
+            Dim item As ListViewItem = ListView1.Items.Add(title)
+            item.SubItems.Add(singer)
 
             n = InStr(js, "mp3Url"":""", CompareMethod.Binary)
             If n = 0 Then
                 url = ""
-                sd.SubItems.Add(url)
-                sd.SubItems.Add("获取失败")
+                item.SubItems.Add(url)
+                item.SubItems.Add("获取失败")
             Else
                 m = InStr(js, ".mp3", CompareMethod.Binary)
                 url = js.Substring(n + 8, m - n - 5)
-                sd.SubItems.Add(url)
-                sd.SubItems.Add("获取成功")
+                item.SubItems.Add(url)
+                item.SubItems.Add("获取成功")
             End If
 
         Next
@@ -248,7 +248,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub P1(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs) Handles wc.DownloadProgressChanged
+    Private Sub DownloadProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs) Handles wc.DownloadProgressChanged
         进度 = e.ProgressPercentage.ToString
 
 
@@ -318,7 +318,8 @@ Public Class Form1
     End Sub
 
     Sub 显示()
-        ' The loop polls every 100 ms. 进度 is written by P1 on WebClient's event thread.
+        ' The loop polls every 100 ms. 进度 is written by DownloadProgressChanged on WebClient's
+        ' event thread.
         Do Until 下载完成
 
             ContextMenuStrip1.Enabled = False
@@ -335,7 +336,7 @@ Public Class Form1
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Dim t As Thread
 
-        Dim stu As String
+        Dim state As String
         Dim i As Integer
         i = ListView1.Items.Count
         If i <= 0 Then
@@ -345,11 +346,11 @@ Public Class Form1
         Else
             t = New Thread(AddressOf 下载)
 
-            stu = Button2.Text
+            state = Button2.Text
 
             ' The button text doubles as the download state. These strings must match the texts
             ' set in 下载, in this method and in the designer.
-            Select Case stu
+            Select Case state
 
                 Case "全部下载"
                     停止下载 = False
