@@ -37,7 +37,6 @@ Public Class Form1
             ToolStripStatusLabel1.Text = "正在获取..."
             StatusStrip1.Refresh()
             ListView1.Items.Clear()
-            i = 0
             For i = 0 To 4
                 If InStr(url, kinds(i), CompareMethod.Binary) Then
                     Exit For
@@ -136,9 +135,7 @@ Public Class Form1
         Dim matches As MatchCollection = reg.Matches(html)
 
 
-        Dim num, n, m As Integer
-
-        num = matches.Count
+        Dim n, m As Integer
 
 
         For Each ma As Match In matches
