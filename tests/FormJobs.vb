@@ -1,4 +1,4 @@
-' The jobs of ../shared/JOBS.md, each through Form1 as the program starts it (My.MyApplication), against
+' The program's jobs, each through Form1 as the program starts it (My.MyApplication), against
 ' the stand-in site of stubs/. As a user would, they take the jobs in turn in one run of the program, in the
 ' order written: Mono's WindowsFormsSynchronizationContext stays with the first UI thread of a process.
 <TestCaseOrderer("网易音乐下载器.InOrder", "tests")>
